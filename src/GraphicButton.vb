@@ -141,9 +141,24 @@ Public Class GraphicButton
             RaiseEvent ArrowKeyPressed(Me, e)
             e.Handled = True
         End If
+        ' PressKeys is a mask, as PressMouseButtons is: its default, Insert, is Return Or Space.
+        If (e.KeyCode = Keys.Return Or e.KeyCode = Keys.Space) AndAlso (e.KeyCode And m_PressKeys) <> 0 Then
+            m_blnKeyDown = True
+            ' Update paints at once, so ClickButton raises PressDown before this method returns.
+            Me.Invalidate()
+            Me.Update()
+        End If
         MyBase.OnKeyDown(e)
 
     End Sub
+
+    ''' <summary>
+    ''' The arrow keys are input keys, so Windows Forms hands them to OnKeyDown instead of moving focus.
+    ''' </summary>
+    Protected Overrides Function IsInputKey(ByVal keyData As Keys) As Boolean
+        If keyData = Keys.Down Or keyData = Keys.Up Or keyData = Keys.Left Or keyData = Keys.Right Then Return True
+        Return MyBase.IsInputKey(keyData)
+    End Function
 
     Protected Overrides Sub OnKeyUp(ByVal e As System.Windows.Forms.KeyEventArgs)
         MyBase.OnKeyUp(e)

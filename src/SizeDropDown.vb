@@ -21,8 +21,8 @@ Public Class SizeDropDown
     Public Event SelectedSizeChangedByProperty(ByVal sender As Object, ByVal NewFontSize As Single)
 
     ''' <summary>
-    ''' True while the SelectedFontSize setter writes the combo text, so that write is not handled
-    ''' as user input by SelectedValueChanged.
+    ''' True while the SelectedFontSize setter or DoneTyping writes the combo text, so that write is
+    ''' not handled as user input by SelectedValueChanged.
     ''' </summary>
     Protected m_blnPropertyChange As Boolean = False
 
@@ -382,6 +382,8 @@ Public Class SizeDropDown
                     ' after the rewrite.
                     intSelectionLength = cmbSize.SelectionLength
 
+                    ' This write selects a matching list item; the flag keeps that from committing again.
+                    m_blnPropertyChange = True
                     'These brackets attempt to do a conversion to see if the thing will throw an exception.
                     cmbSize.Text = (CType(cmbSize.Text, Single))
                     ' The string-to-Single round trip before this line normalises the text, for
@@ -418,6 +420,8 @@ Public Class SizeDropDown
                             MessageBoxIcon.Error, _
                             MessageBoxDefaultButton.Button3 _
                             )
+                Finally
+                    m_blnPropertyChange = False
                 End Try
             End If
         Catch exError As Exception
