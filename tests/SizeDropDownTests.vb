@@ -40,11 +40,10 @@ Public Class SizeDropDownTests
     Sub PickingFromTheListCommitsTheSize()
         Using Ui.Show(sizes)
             Click(sizes)
-            Dim p As Point = sizes.PointToScreen(New Point(sizes.Width - 5, sizes.Height \ 2))
-            Xdo("mousemove " & p.X & " " & p.Y)
+            MoveTo(sizes, sizes.Width - 5, sizes.Height \ 2)
             Xdo("click 1")
-            p = sizes.PointToScreen(New Point(20, sizes.Height + 3 * combo.ItemHeight + combo.ItemHeight \ 2 + 1))
-            Xdo("mousemove " & p.X & " " & p.Y)
+            ' The fourth item of the list that drops below the combo: 5.
+            MoveTo(sizes, 20, sizes.Height + 3 * combo.ItemHeight + combo.ItemHeight \ 2 + 1)
             Xdo("click 1")
             Assert.Equal({"set by click 5", "changed by click 5"}, log)
             Assert.Equal(5.0F, sizes.SelectedFontSize)
@@ -100,18 +99,21 @@ Public Class SizeDropDownTests
         Assert.Equal(1, combo.MaxDropDownItems)
     End Sub
 
-    ''' <summary>Runs a HandleError call while a timer reads its box and answers it with Return.</summary>
+    ''' <summary>
+    ''' Runs a HandleError call while a timer reads its box (Mono keeps the message in msgbox_text)
+    ''' and answers it with Return, again on each tick until the box is gone.
+    ''' </summary>
     Private Function Answered(ByVal handle As Func(Of DialogResult), ByRef text As String) As DialogResult
         Dim shown As String = Nothing
         Dim timer As New Timer With {.Interval = 300}
         AddHandler timer.Tick, Sub()
-                                   timer.Stop()
                                    Dim box As Form = Application.OpenForms(Application.OpenForms.Count - 1)
-                                   shown = box.Text & "|" & CStr(box.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box))
+                                   If shown Is Nothing Then shown = box.Text & "|" & CStr(box.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box))
                                    Process.Start("xdotool", "key Return")
                                End Sub
         timer.Start()
         Answered = handle()
+        timer.Dispose()
         text = shown
     End Function
 

@@ -34,9 +34,14 @@ Module Ui
         Pump()
     End Sub
 
-    Sub Click(ByVal c As Control, Optional ByVal button As Integer = 1)
-        Dim p As Point = c.PointToScreen(New Point(c.Width \ 2, c.Height \ 2))
+    ''' <summary>Moves the pointer over a point of the control.</summary>
+    Sub MoveTo(ByVal c As Control, ByVal x As Integer, ByVal y As Integer)
+        Dim p As Point = c.PointToScreen(New Point(x, y))
         Xdo("mousemove " & p.X & " " & p.Y)
+    End Sub
+
+    Sub Click(ByVal c As Control, Optional ByVal button As Integer = 1)
+        MoveTo(c, c.Width \ 2, c.Height \ 2)
         Xdo("click " & button)
     End Sub
 End Module
