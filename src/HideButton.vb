@@ -82,63 +82,73 @@ Public Class HideButton : Inherits ClickButton
         ' below.
         lRect = New Rectangle(2, 2, Width - 4, Height - 4)
         g.FillRectangle(lhbBackground, lRect)
+        lhbBackground.Dispose()
 
         lhbText = New SolidBrush(MyBase.ForeColor)
+        Dim lpText As New Pen(lhbText)
         Select Case Me.CurrentDirection
             Case ArrowDirection.Down
                 ' Arms rise H-5 pixels over H-5 sideways, so they sit at 45 degrees. With H=15 the
                 ' tip is at (W/2, 12) and the arms end at (W/2 plus or minus 10, 2). "/" is
                 ' floating division, so an odd width such as 15 gives x=7.5. Arms wider than the
                 ' control are clipped.
-                e.Graphics.DrawLine(New Pen(lhbText), _
+                e.Graphics.DrawLine(lpText, _
                     New PointF(Me.Width / 2, _
                         Me.Height - 3), _
                                     New PointF(Me.Width / 2 + Me.Height - 5, 2))
-                e.Graphics.DrawLine(New Pen(lhbText), _
+                e.Graphics.DrawLine(lpText, _
                     New PointF(Me.Width / 2, _
                         Me.Height - 3), _
                         New PointF(Me.Width / 2 - (Me.Height - 5), 2))
             Case ArrowDirection.Left
                 ' Same 45-degree shape on its side, sized by width: W=15, H=15 puts the tip at (2,
                 ' 7.5) and the arm ends at y=17.5 and y=-2.5, partly outside the control.
-                e.Graphics.DrawLine(New Pen(lhbText), _
+                e.Graphics.DrawLine(lpText, _
                     New PointF(2, _
                         Me.Height / 2), _
                                     New PointF(Me.Width - 3, Me.Height / 2 + (Me.Width - 5)))
-                e.Graphics.DrawLine(New Pen(lhbText), _
+                e.Graphics.DrawLine(lpText, _
                     New PointF(2, _
                         Me.Height / 2), _
                         New PointF(Me.Width - 3, _
                                    Me.Height / 2 - (Me.Width - 5)))
             Case ArrowDirection.Right
-                e.Graphics.DrawLine(New Pen(lhbText), _
+                e.Graphics.DrawLine(lpText, _
                     New PointF(Me.Width - 3, _
                         Me.Height / 2), _
                                     New PointF(2, Me.Height / 2 + (Me.Width - 5)))
-                e.Graphics.DrawLine(New Pen(lhbText), _
+                e.Graphics.DrawLine(lpText, _
                     New PointF(Me.Width - 3, _
                         Me.Height / 2), _
                         New PointF(2, _
                                    Me.Height / 2 - (Me.Width - 5)))
             Case ArrowDirection.Up
-                e.Graphics.DrawLine(New Pen(lhbText), _
+                e.Graphics.DrawLine(lpText, _
                     New PointF(Me.Width / 2, _
                         2), _
                                     New PointF(Me.Width / 2 + Me.Height - 5, Me.Height - 3))
-                e.Graphics.DrawLine(New Pen(lhbText), _
+                e.Graphics.DrawLine(lpText, _
                     New PointF(Me.Width / 2, _
                         2), _
                         New PointF(Me.Width / 2 - (Me.Height - 5), _
                                    Me.Height - 3))
         End Select
+        lpText.Dispose()
+        lhbText.Dispose()
 
         ' The outer frame is always drawn; only its colors show focus.
         If Me.ContainsFocus Then
             lhb = New Drawing2D.HatchBrush(Drawing2D.HatchStyle.Percent50, SystemColors.Highlight, System.Drawing.SystemColors.ControlDark)
-            g.DrawRectangle(New Pen(lhb), New Rectangle(0, 0, Width - 1, Height - 1))
+            Using lpFrame As New Pen(lhb)
+                g.DrawRectangle(lpFrame, New Rectangle(0, 0, Width - 1, Height - 1))
+            End Using
+            lhb.Dispose()
         Else
             lhb = New Drawing.Drawing2D.HatchBrush(Drawing2D.HatchStyle.Percent50, BackColor, SystemColors.ControlLight)
-            g.DrawRectangle(New Pen(lhb), New Rectangle(0, 0, Width - 1, Height - 1))
+            Using lpFrame As New Pen(lhb)
+                g.DrawRectangle(lpFrame, New Rectangle(0, 0, Width - 1, Height - 1))
+            End Using
+            lhb.Dispose()
         End If
 
         ' Sunken bevel only while pressed and hovered; a press with the pointer outside falls
@@ -174,7 +184,10 @@ Public Class HideButton : Inherits ClickButton
             lhb = New Drawing2D.HatchBrush(Drawing2D.HatchStyle.Percent50, _
                                            SystemColors.Control, _
                                            SystemColors.GrayText)
-            e.Graphics.DrawRectangle(New Pen(lhb), New Rectangle(1, 1, Width - 3, Height - 3))
+            Using lpFrame As New Pen(lhb)
+                e.Graphics.DrawRectangle(lpFrame, New Rectangle(1, 1, Width - 3, Height - 3))
+            End Using
+            lhb.Dispose()
         End If
     End Sub
 

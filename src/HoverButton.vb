@@ -29,15 +29,18 @@ Public Class HoverButton : Inherits ClickButton
 
         If Me.Text.Length > 0 Then
             Dim sf As New StringFormat
+            Dim lsbText As New SolidBrush(MyBase.ForeColor)
             sf.Alignment = StringAlignment.Center
             sf.LineAlignment = StringAlignment.Center
             e.Graphics.DrawString(Me.Text, _
                                   MyBase.Font, _
-                                  New SolidBrush(MyBase.ForeColor), _
+                                  lsbText, _
                                   New RectangleF(1, 1, _
                                                  Me.Width - 1, _
                                                  Me.Height - 1), _
                                                  sf)
+            lsbText.Dispose()
+            sf.Dispose()
         ElseIf Not (m_picPicture Is Nothing) Then
             ' Centered by image size: a 16-pixel image in a 40-pixel-wide button starts at x=12.
             e.Graphics.DrawImage(m_picPicture, (Me.Width - m_picPicture.PhysicalDimension.Width) / 2, (Me.Height - m_picPicture.PhysicalDimension.Height) / 2)
@@ -61,13 +64,22 @@ Public Class HoverButton : Inherits ClickButton
             ' Hover with focus uses one color twice, giving a solid dark frame.
             If (m_blnMouseOver) And Me.ContainsFocus Then
                 lhb = New Drawing2D.HatchBrush(Drawing2D.HatchStyle.Percent50, SystemColors.ControlDarkDark, SystemColors.ControlDarkDark)
-                e.Graphics.DrawRectangle(New Pen(lhb), New Rectangle(0, 0, Width - 1, Height - 1))
+                Using lpFrame As New Pen(lhb)
+                    e.Graphics.DrawRectangle(lpFrame, New Rectangle(0, 0, Width - 1, Height - 1))
+                End Using
+                lhb.Dispose()
             ElseIf m_blnMouseOver Then
                 lhb = New Drawing2D.HatchBrush(Drawing2D.HatchStyle.Percent50, SystemColors.ControlDarkDark, SystemColors.ControlLightLight)
-                e.Graphics.DrawRectangle(New Pen(lhb), New Rectangle(0, 0, Width - 1, Height - 1))
+                Using lpFrame As New Pen(lhb)
+                    e.Graphics.DrawRectangle(lpFrame, New Rectangle(0, 0, Width - 1, Height - 1))
+                End Using
+                lhb.Dispose()
             ElseIf Me.BetweenFocusEvents Then
                 lhb = New Drawing2D.HatchBrush(Drawing2D.HatchStyle.Percent50, SystemColors.Highlight, System.Drawing.SystemColors.ControlDark)
-                e.Graphics.DrawRectangle(New Pen(lhb), New Rectangle(0, 0, Width - 1, Height - 1))
+                Using lpFrame As New Pen(lhb)
+                    e.Graphics.DrawRectangle(lpFrame, New Rectangle(0, 0, Width - 1, Height - 1))
+                End Using
+                lhb.Dispose()
             End If
         End If
 

@@ -42,7 +42,9 @@ Public Class ArrowButton
             ' DrawRectangle covers width plus one pixel, so Width - 1 keeps the border inside the
             ' control.
             e.Graphics.DrawRectangle(System.Drawing.SystemPens.ControlDark, New Rectangle(0, 0, Me.Width - 1, Me.Height - 1))
-            e.Graphics.FillRectangle(New System.Drawing.SolidBrush(Me.BackColor), New Rectangle(1, 1, Me.Width - 2, Me.Height - 2))
+            Using myBackBrush As New System.Drawing.SolidBrush(Me.BackColor)
+                e.Graphics.FillRectangle(myBackBrush, New Rectangle(1, 1, Me.Width - 2, Me.Height - 2))
+            End Using
 
             Dim myArrowPoints(2) As PointF
             ' The pressed arrow sits one pixel right and down from the normal one. For example,
@@ -56,7 +58,9 @@ Public Class ArrowButton
             myArrowPoints(1).Y = CSng((Me.Height - Me.ArrowHeight) / 2 + 1)
             myArrowPoints(2).Y = CSng((Me.Height + Me.ArrowHeight) / 2 + 1)
 
-            e.Graphics.FillPolygon(New System.Drawing.SolidBrush(System.Drawing.SystemColors.ControlText), myArrowPoints)
+            Using myArrowBrush As New System.Drawing.SolidBrush(System.Drawing.SystemColors.ControlText)
+                e.Graphics.FillPolygon(myArrowBrush, myArrowPoints)
+            End Using
         Else
             e.Graphics.DrawLine(System.Drawing.SystemPens.ControlLightLight, 1, 1, Me.Width - 2, 1)
             e.Graphics.DrawLine(System.Drawing.SystemPens.ControlLightLight, 1, 1, 1, Me.Height - 2)
@@ -69,7 +73,9 @@ Public Class ArrowButton
             e.Graphics.DrawLine(System.Drawing.SystemPens.ControlDarkDark, Me.Width - 1, 1, Me.Width - 1, Me.Height - 1)
             e.Graphics.DrawLine(System.Drawing.SystemPens.ControlDarkDark, 1, Me.Height - 1, Me.Width - 1, Me.Height - 1)
 
-            e.Graphics.FillRectangle(New System.Drawing.SolidBrush(Me.BackColor), New Rectangle(2, 2, Me.Width - 4, Me.Height - 4))
+            Using myBackBrush As New System.Drawing.SolidBrush(Me.BackColor)
+                e.Graphics.FillRectangle(myBackBrush, New Rectangle(2, 2, Me.Width - 4, Me.Height - 4))
+            End Using
 
             If (Me.Enabled = False) Then
                 Dim myArrowHighlightPoints(2) As PointF
@@ -104,7 +110,9 @@ Public Class ArrowButton
                 myArrowPoints(1).Y = CSng((Me.Height - Me.ArrowHeight) / 2)
                 myArrowPoints(2).Y = CSng((Me.Height + Me.ArrowHeight) / 2)
 
-                e.Graphics.FillPolygon(New System.Drawing.SolidBrush(System.Drawing.SystemColors.ControlText), myArrowPoints)
+                Using myArrowBrush As New System.Drawing.SolidBrush(System.Drawing.SystemColors.ControlText)
+                    e.Graphics.FillPolygon(myArrowBrush, myArrowPoints)
+                End Using
             End If
         End If
 
