@@ -24,7 +24,7 @@ Public Class GraphicButton
     Protected m_blnMouseDown As Boolean = False
     Protected m_blnKeyDown As Boolean = False
 
-    Protected m_PressKeys As Keys = Keys.Insert
+    Protected m_PressKeys As Keys = Keys.Return Or Keys.Space
     Property PressKeys() As Keys
         Get
             Return m_PressKeys
@@ -141,7 +141,7 @@ Public Class GraphicButton
             RaiseEvent ArrowKeyPressed(Me, e)
             e.Handled = True
         End If
-        ' PressKeys is a mask, as PressMouseButtons is: its default, Insert, is Return Or Space.
+        ' PressKeys is a mask, as PressMouseButtons is.
         If (e.KeyCode = Keys.Return Or e.KeyCode = Keys.Space) AndAlso (e.KeyCode And m_PressKeys) <> 0 Then
             m_blnKeyDown = True
             ' Update paints at once, so ClickButton raises PressDown before this method returns.
