@@ -69,40 +69,40 @@ Public Class GraphicButton
     End Sub
 
     Protected Overrides Sub OnMouseDown(ByVal e As System.Windows.Forms.MouseEventArgs)
-        Dim llngMouseButtonDownLeft As Boolean
-        Dim llngMouseButtonDownMiddle As Boolean
-        Dim llngMouseButtonDownRight As Boolean
-        Dim llngMouseButtonDownXButton1 As Boolean
-        Dim llngMouseButtonDownXButton2 As Boolean
+        Dim lblnMouseButtonDownLeft As Boolean
+        Dim lblnMouseButtonDownMiddle As Boolean
+        Dim lblnMouseButtonDownRight As Boolean
+        Dim lblnMouseButtonDownXButton1 As Boolean
+        Dim lblnMouseButtonDownXButton2 As Boolean
 
-        Dim llngPressMouseButtonLeft As Boolean
-        Dim llngPressMouseButtonMiddle As Boolean
-        Dim llngPressMouseButtonRight As Boolean
-        Dim llngPressMouseButtonXButton1 As Boolean
-        Dim llngPressMouseButtonXButton2 As Boolean
+        Dim lblnPressMouseButtonLeft As Boolean
+        Dim lblnPressMouseButtonMiddle As Boolean
+        Dim lblnPressMouseButtonRight As Boolean
+        Dim lblnPressMouseButtonXButton1 As Boolean
+        Dim lblnPressMouseButtonXButton2 As Boolean
 
         MyBase.OnMouseDown(e)
 
         ' Control.MouseButtons is every button held right now, not just e.Button. With the mask
         ' set to Right only, holding Right while clicking Left still counts as a press.
-        llngMouseButtonDownLeft = (Control.MouseButtons And MouseButtons.Left) <> 0
-        llngMouseButtonDownMiddle = (Control.MouseButtons And MouseButtons.Middle) <> 0
-        llngMouseButtonDownRight = (Control.MouseButtons And MouseButtons.Right) <> 0
-        llngMouseButtonDownXButton1 = (Control.MouseButtons And MouseButtons.XButton1) <> 0
-        llngMouseButtonDownXButton2 = (Control.MouseButtons And MouseButtons.XButton2) <> 0
+        lblnMouseButtonDownLeft = (Control.MouseButtons And MouseButtons.Left) <> 0
+        lblnMouseButtonDownMiddle = (Control.MouseButtons And MouseButtons.Middle) <> 0
+        lblnMouseButtonDownRight = (Control.MouseButtons And MouseButtons.Right) <> 0
+        lblnMouseButtonDownXButton1 = (Control.MouseButtons And MouseButtons.XButton1) <> 0
+        lblnMouseButtonDownXButton2 = (Control.MouseButtons And MouseButtons.XButton2) <> 0
 
-        llngPressMouseButtonLeft = (Me.m_PressMouseButtons And MouseButtons.Left) <> 0
-        llngPressMouseButtonMiddle = (Me.m_PressMouseButtons And MouseButtons.Middle) <> 0
-        llngPressMouseButtonRight = (Me.m_PressMouseButtons And MouseButtons.Right) <> 0
-        llngPressMouseButtonXButton1 = (Me.m_PressMouseButtons And MouseButtons.XButton1) <> 0
-        llngPressMouseButtonXButton2 = (Me.m_PressMouseButtons And MouseButtons.XButton2) <> 0
+        lblnPressMouseButtonLeft = (Me.m_PressMouseButtons And MouseButtons.Left) <> 0
+        lblnPressMouseButtonMiddle = (Me.m_PressMouseButtons And MouseButtons.Middle) <> 0
+        lblnPressMouseButtonRight = (Me.m_PressMouseButtons And MouseButtons.Right) <> 0
+        lblnPressMouseButtonXButton1 = (Me.m_PressMouseButtons And MouseButtons.XButton1) <> 0
+        lblnPressMouseButtonXButton2 = (Me.m_PressMouseButtons And MouseButtons.XButton2) <> 0
 
         ' A press also needs mouse capture; without it nothing changes.
-        If ((llngMouseButtonDownLeft And llngPressMouseButtonLeft) _
-                    Or (llngMouseButtonDownMiddle And llngPressMouseButtonMiddle) _
-                    Or (llngMouseButtonDownRight And llngPressMouseButtonRight) _
-                    Or (llngMouseButtonDownXButton1 And llngPressMouseButtonXButton1) _
-                    Or (llngMouseButtonDownXButton2 And llngPressMouseButtonXButton2)) _
+        If ((lblnMouseButtonDownLeft And lblnPressMouseButtonLeft) _
+                    Or (lblnMouseButtonDownMiddle And lblnPressMouseButtonMiddle) _
+                    Or (lblnMouseButtonDownRight And lblnPressMouseButtonRight) _
+                    Or (lblnMouseButtonDownXButton1 And lblnPressMouseButtonXButton1) _
+                    Or (lblnMouseButtonDownXButton2 And lblnPressMouseButtonXButton2)) _
                      AndAlso Me.Capture Then
 
             m_blnMouseDown = True
