@@ -74,18 +74,18 @@ Public Class HideButton : Inherits ClickButton
         MyBase.OnPaint(e)
 
         Dim g As Graphics = e.Graphics
-        Dim lhbBackground As New SolidBrush(MyBase.BackColor)
-        Dim lhbText As SolidBrush
+        Dim lsbBackground As New SolidBrush(MyBase.BackColor)
+        Dim lsbText As SolidBrush
         Dim lhb As Drawing2D.HatchBrush
         Dim lRect As Rectangle
         ' Fills only the inside; the 2-pixel margin is covered by the frame and bevel lines drawn
         ' below.
         lRect = New Rectangle(2, 2, Width - 4, Height - 4)
-        g.FillRectangle(lhbBackground, lRect)
-        lhbBackground.Dispose()
+        g.FillRectangle(lsbBackground, lRect)
+        lsbBackground.Dispose()
 
-        lhbText = New SolidBrush(MyBase.ForeColor)
-        Dim lpText As New Pen(lhbText)
+        lsbText = New SolidBrush(MyBase.ForeColor)
+        Dim lpText As New Pen(lsbText)
         Select Case Me.CurrentDirection
             Case ArrowDirection.Down
                 ' Arms rise H-5 pixels over H-5 sideways, so they sit at 45 degrees. With H=15 the
@@ -134,7 +134,7 @@ Public Class HideButton : Inherits ClickButton
                                    Me.Height - 3))
         End Select
         lpText.Dispose()
-        lhbText.Dispose()
+        lsbText.Dispose()
 
         ' The outer frame is always drawn; only its colors show focus.
         If Me.ContainsFocus Then
