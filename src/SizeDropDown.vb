@@ -314,7 +314,7 @@ Public Class SizeDropDown
         End Set
     End Property
 
-    Private Sub FontDropDown_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
+    Private Sub SizeDropDown_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
         Try
             If Not cmbSize Is Nothing Then
                 ' The control's height always follows the combo, so it cannot be made taller.
