@@ -121,6 +121,6 @@ Public Class ArrowButton
     Private Sub ArrowButton_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Enter
         ' Passing focus on keeps this button from ever holding keyboard focus, even when reached
         ' by a mouse click or code; the last True wraps past the end of the tab order.
-        Me.Parent.SelectNextControl(DirectCast(Me, Control), True, True, True, True)
+        Me.Parent.SelectNextControl(Me, True, True, True, True)
     End Sub
 End Class
