@@ -1,7 +1,7 @@
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' Jobs 1 to 7 of shared/JOBS.md: the buttons on a shown form, pressed with the pointer and the keys.
+''' The buttons on a shown form, pressed with the pointer and the keys.
 ''' </summary>
 Public Class ButtonTests
     Private log As New List(Of String)

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Jobs 8 to 13 of shared/JOBS.md: a SizeDropDown on a shown form, picked from, typed into and left.
+''' A SizeDropDown on a shown form, picked from, typed into and left.
 ''' </summary>
 Public Class SizeDropDownTests
     Private log As New List(Of String)
